@@ -51,6 +51,7 @@ Module JK_ImportEDK_XML
             End If
         End If
         _form.Refresh()
+        _Dokumenty = New Dokumenty_EDK_Class
         ' Documents from a previous run are dropped once, before the loop. Documents from every
         ' file chosen in this run accumulate in _Dokumenty.
         _Dokumenty.Dokumenty_EDK = Nothing
