@@ -1,0 +1,66 @@
+<Collection("Program")>
+Public Class Testy_Importu
+    Private ReadOnly P As Program
+
+    Public Sub New(ByVal P As Program)
+        Me.P = P
+    End Sub
+
+    Private Shared Function Dokument(ByVal Numer As String, ByVal Nip As String) As XElement
+        Return <DOKUMENT_INNY_PRZYCHOD>
+                   <REJESTR>EDK</REJESTR><NUMER><%= Numer %></NUMER><DATA_WYSTAWIENIA>2026-03-01</DATA_WYSTAWIENIA><DATA_OPERACJI>2026-03-02</DATA_OPERACJI>
+                   <TERMIN>2026-03-20</TERMIN><NAZWA1>Firma Testowa</NAZWA1><NIP><%= Nip %></NIP><KRAJ>PL</KRAJ><FORMA_PLATNOSCI>przelew</FORMA_PLATNOSCI>
+                   <WALUTA>EUR</WALUTA><KWOTA_RAZEM>100.00</KWOTA_RAZEM><KWOTA_RAZEM_PLN>430.00</KWOTA_RAZEM_PLN>
+               </DOKUMENT_INNY_PRZYCHOD>
+    End Function
+
+    Private Shared Function Plik(ParamArray Dokumenty As XElement()) As XElement
+        Return <ROOT><DOKUMENTY_INNE_PRZYCHOD><%= Dokumenty %></DOKUMENTY_INNE_PRZYCHOD></ROOT>
+    End Function
+
+    <Fact>
+    Public Sub Nowy_NIP_zaklada_kontrahenta_i_zapis_a_ponowny_import_to_duplikat()
+        P.Importuj(Plik(Dokument("N/1", "1234563218")))
+        Dim Kontrahent = P.Baza("SELECT Knt_KntID FROM cdn.Kontrahenci WHERE Knt_Kod = '1234563218' AND Knt_Nip = '1234563218'")
+        Assert.NotNull(Kontrahent)
+        Assert.Equal("1|100.00|430.00|EUR|przelew|2026-03-02|2026-03-20", P.Baza("SELECT count(*) || '|' || max(EDO_KwotaRazem) || '|' || max(EDO_KwotaRazemSys) || '|' || max(EDO_Waluta) || '|' || max(FPl_Nazwa) || '|' || max(EDO_DataDok) || '|' || max(EDO_Termin) FROM cdn.EwidencjeDodatkowe JOIN cdn.FormyPlatnosci ON FPl_FPlID = EDO_FPlID WHERE EDO_NumerObcy = 'N/1' AND EDO_PodID = " & Kontrahent))
+
+        P.Importuj(Plik(Dokument("N/1", "1234563218")))
+        Assert.Equal(1L, P.Baza("SELECT count(*) FROM cdn.EwidencjeDodatkowe WHERE EDO_NumerObcy = 'N/1'"))
+        Assert.Contains("duplikacja z dokumentem(ami)", P.Status)
+    End Sub
+
+    <Fact>
+    Public Sub Kontrahent_z_UE_i_osoba_z_PESEL_sa_zakladani_raz()
+        Dim Z_UE = Dokument("U/1", "DE123456789")
+        Z_UE.<KRAJ>.Value = "DE"
+        Dim Osoba = Dokument("U/2", "")
+        Osoba.<NAZWA1>.Value = "Jan Kowalski"
+        Dim Plik_UE = Plik(Z_UE, Osoba)
+        Plik_UE.AddFirst(<KONTRAHENCI><KONTRAHENT><ADRESY><ADRES><NAZWA1>Jan Kowalski</NAZWA1><PESEL>44051401359</PESEL></ADRES></ADRESY></KONTRAHENT></KONTRAHENCI>)
+        ' The second import finds both contractors, so both records are duplicates.
+        P.Importuj(Plik_UE)
+        P.Importuj(Plik_UE)
+        Assert.Equal(2L, P.Baza("SELECT count(*) FROM cdn.EwidencjeDodatkowe WHERE EDO_NumerObcy IN ('U/1', 'U/2')"))
+        Assert.Equal("DE|123456789|DE|0|3", P.Baza("SELECT Knt_NipKraj || '|' || Knt_Nip || '|' || Knt_KrajISO || '|' || Knt_Finalny || '|' || Knt_Export FROM cdn.Kontrahenci JOIN cdn.EwidencjeDodatkowe ON EDO_PodID = Knt_KntID WHERE Knt_Kod = 'DE123456789' AND EDO_NumerObcy = 'U/1'"))
+        Assert.Equal(1, P.Baza("SELECT Knt_Finalny FROM cdn.Kontrahenci JOIN cdn.EwidencjeDodatkowe ON EDO_PodID = Knt_KntID WHERE Knt_Kod = 'PESEL:44051401359' AND EDO_NumerObcy = 'U/2'"))
+    End Sub
+
+    <Fact>
+    Public Sub Nieokreslony_kontrahent_dla_brakujacego()
+        Try
+            P.UI(Sub() P.Okno.RadioButton_Nieokreslony.Checked = True)
+            P.Importuj(Plik(Dokument("B/1", "")))
+            Assert.Equal(1, P.Baza("SELECT EDO_PodID FROM cdn.EwidencjeDodatkowe WHERE EDO_NumerObcy = 'B/1'"))
+        Finally
+            P.UI(Sub() P.Okno.RadioButton1.Checked = True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Wersja_demo_zapisuje_dziesiec_z_jedenastu()
+        P.Importuj(Plik(Enumerable.Range(1, 11).Select(Function(i) Dokument("D/" & i, "1111111111")).ToArray))
+        Assert.Equal(10L, P.Baza("SELECT count(*) FROM cdn.EwidencjeDodatkowe WHERE EDO_NumerObcy LIKE 'D/%'"))
+        Assert.Contains("Wersja DEMO przenosi max 10 dokumentów!", P.Status)
+    End Sub
+End Class
