@@ -63,4 +63,17 @@ Public Class Testy_Importu
         Assert.Equal(10L, P.Baza("SELECT count(*) FROM cdn.EwidencjeDodatkowe WHERE EDO_NumerObcy LIKE 'D/%'"))
         Assert.Contains("Wersja DEMO przenosi max 10 dokumentów!", P.Status)
     End Sub
+
+    <Fact>
+    Public Sub Firma_spoza_cdn_Bazy_nie_loguje_i_nie_importuje()
+        P.Wczytaj_Folder(Plik(Dokument("L/1", "1234563218")))
+        P.Baza("UPDATE cdn.Bazy SET Baz_Nazwa = 'Inna firma'")
+        Try
+            P.Kliknij(P.Okno.Button_Zapisz, ("Błąd logowania", "OK", Nothing))
+        Finally
+            P.Baza("UPDATE cdn.Bazy SET Baz_Nazwa = 'Firma demonstracyjna'")
+        End Try
+        Assert.Equal(0L, P.Baza("SELECT count(*) FROM cdn.EwidencjeDodatkowe WHERE EDO_NumerObcy = 'L/1'"))
+        Assert.True(P.UI(Function() P.Okno.Button_Zapisz.Enabled))
+    End Sub
 End Class

@@ -12,7 +12,7 @@ Public Module Module_JK_Funkcje
     ''' <summary>
     ''' The connection that Ustal_Connection opens, and its string.
     ''' </summary>
-    Public JK_Connection As NpgsqlConnection
+    Private JK_Connection As NpgsqlConnection
     Private JK_Connection_String As String
 
     ''' <summary>
