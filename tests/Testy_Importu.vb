@@ -21,9 +21,8 @@ Public Class Testy_Importu
     <Fact>
     Public Sub Nowy_NIP_zaklada_kontrahenta_i_zapis_a_ponowny_import_to_duplikat()
         P.Importuj(Plik(Dokument("N/1", "1234563218")))
-        Dim Kontrahent = P.Baza("SELECT Knt_KntID FROM cdn.Kontrahenci WHERE Knt_Kod = '1234563218' AND Knt_Nip = '1234563218'")
-        Assert.NotNull(Kontrahent)
-        Assert.Equal("1|100.00|430.00|EUR|przelew|2026-03-02|2026-03-20", P.Baza("SELECT count(*) || '|' || max(EDO_KwotaRazem) || '|' || max(EDO_KwotaRazemSys) || '|' || max(EDO_Waluta) || '|' || max(FPl_Nazwa) || '|' || max(EDO_DataDok) || '|' || max(EDO_Termin) FROM cdn.EwidencjeDodatkowe JOIN cdn.FormyPlatnosci ON FPl_FPlID = EDO_FPlID WHERE EDO_NumerObcy = 'N/1' AND EDO_PodID = " & Kontrahent))
+        ' The record joins the contractor created under its NIP.
+        Assert.Equal("1|100.00|430.00|EUR|przelew|2026-03-02|2026-03-20", P.Baza("SELECT count(*) || '|' || max(EDO_KwotaRazem) || '|' || max(EDO_KwotaRazemSys) || '|' || max(EDO_Waluta) || '|' || max(FPl_Nazwa) || '|' || max(EDO_DataDok) || '|' || max(EDO_Termin) FROM cdn.EwidencjeDodatkowe JOIN cdn.FormyPlatnosci ON FPl_FPlID = EDO_FPlID JOIN cdn.Kontrahenci ON Knt_KntID = EDO_PodID WHERE EDO_NumerObcy = 'N/1' AND Knt_Kod = '1234563218' AND Knt_Nip = '1234563218'"))
 
         P.Importuj(Plik(Dokument("N/1", "1234563218")))
         Assert.Equal(1L, P.Baza("SELECT count(*) FROM cdn.EwidencjeDodatkowe WHERE EDO_NumerObcy = 'N/1'"))
