@@ -65,8 +65,8 @@ Public Class Form1
         TSL_Status.Text = ""
     End Sub
     ''' <summary>
-    ''' Returns the contractor for a document with no match. That is !NIEOKREŚLONY! when chosen or
-    ''' on error, otherwise a new record keyed by NIP, PESEL or code.
+    ''' Returns the contractor for a document with no match. That is !NIEOKREŚLONY! when chosen, on
+    ''' error or with nothing to key a new record, otherwise a new record keyed by NIP, PESEL or code.
     ''' </summary>
     Public Function Dodaj_KNT_New(ByVal Podmiot As JK_Struktury.Podmiot) As CDNHeal.Kontrahent
         Dim rKontrahent_KNT As CDNHeal.Kontrahent = New CDNHeal.KontrahentClass
@@ -118,12 +118,13 @@ Public Class Form1
                 ElseIf Podmiot.Kod.Trim <> "" Then
                     If _Uzyj_Kodu_Jako_Akronimu Then
                         rKontrahent_KNT = Podmioty.addNew
+                    Else : Return Uzyj_KNT_Nieokreslony_New(rKontrahent_KNT, Podmiot)
                     End If
                     ' This must match the akronim announced in the invalid-NIP message above.
                     rKontrahent_KNT.Akronim = IIf(_Uzyj_Kodu_Jako_Akronimu, IIf(Podmiot.Kod.Trim <> "", Podmiot.Kod.Trim, "!NIEOKREŚLONY!"), "!NIEOKREŚLONY!")
                     rKontrahent_KNT.NumerNIP.NIPKraj = IIf(Podmiot.Nip_Kraj <> "PL", Podmiot.Nip_Kraj, "")
                     rKontrahent_KNT.NumerNIP.NipE = Podmiot.Nip
-                Else : oo()
+                Else : Return Uzyj_KNT_Nieokreslony_New(rKontrahent_KNT, Podmiot)
                 End If
                 rKontrahent_KNT.KrajISO = JK_NIP.JK_Oddaj_Kraj_UE_ISO(Podmiot.Adres.Kraj)
                 rKontrahent_KNT.Finalny = 1
@@ -262,6 +263,9 @@ Public Class Form1
                                 ' The "PESEL:" key must match the Akronim that Dodaj_KNT_New gives
                                 ' a private person, or this lookup cannot find it.
                                 Kontrahent_KNT = JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").Item(" Knt_Kod='PESEL:" & Replace(Dokument_EDK.Podmiot.PESEL, "'", "''") & "' ")
+                            ElseIf _Uzyj_Kodu_Jako_Akronimu And Dokument_EDK.Podmiot.Kod.Trim <> "" Then
+                                ' The code is the Akronim that Dodaj_KNT_New gives such a contractor.
+                                Kontrahent_KNT = JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").Item(" Knt_Kod='" & Replace(Dokument_EDK.Podmiot.Kod.Trim, "'", "''") & "' ")
                             Else
                                 Form_Status_Dodaj_Opis_Debug("#P" & " (Odszukanie kontrahenta - pusty NIP i pusty PESEL)", False, "", False)
                                 Kontrahent_KNT = Dodaj_KNT_New(Dokument_EDK.Podmiot)

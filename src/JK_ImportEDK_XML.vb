@@ -54,7 +54,7 @@ Module JK_ImportEDK_XML
         _Dokumenty = New Dokumenty_EDK_Class
         ' Documents from a previous run are dropped once, before the loop. Documents from every
         ' file chosen in this run accumulate in _Dokumenty.
-        _Dokumenty.Dokumenty_EDK = Nothing
+        _Dokumenty.Dokumenty_EDK = {}
         Dim str As String
         ' The encoding name comes from the register. An unknown name makes GetEncoding throw
         ' before any file is read, outside both Try blocks.
@@ -69,6 +69,7 @@ Module JK_ImportEDK_XML
             ' The progress window is shown again for each file, because each Catch and the success
             ' path hide it.
             JK_Progres_Pokaz_Center_Form(_form, JK_Progres)
+            Dim Liczba_Dokumentow As Integer = _Dokumenty.Dokumenty_EDK.Length
             Try
 
                 ' The file is decoded with the configured encoding. Because LoadXml then receives
@@ -138,11 +139,9 @@ Module JK_ImportEDK_XML
                                                         BAZA_ZRD_ID = nod1.InnerText.Trim
                                                     Case "DOKUMENT_INNY_ROZCHOD".ToUpper
                                                         Dim _Dokument As New Dokumenty_EDK_Class.Dokument_EDK_Class
-                                                        ' A document starts as Przychody. Any TYP child
-                                                        ' switches it to Rozchody whatever its text, so a
-                                                        ' document in this section without TYP stays
-                                                        ' Przychody.
-                                                        _Dokument.TypRejestru = Dokumenty_EDK_Class.Dokument_EDK_Class._TypRejestru.Przychody
+                                                        ' Every document in this section ends as Rozchody,
+                                                        ' with or without a TYP child.
+                                                        _Dokument.TypRejestru = Dokumenty_EDK_Class.Dokument_EDK_Class._TypRejestru.Rozchody
                                                         For Each dok_node As XmlElement In nod1
                                                             Select Case dok_node.Name.ToUpper
                                                                 Case "TYP".ToUpper
@@ -402,22 +401,20 @@ Module JK_ImportEDK_XML
                     JK_Progres_Ukryj(JK_Progres)
                     JK_Komunikat(_Tlo.Blad, _Ikona.Blad, "Błąd dekodowania danych pliku XML", ex.Message, "", _Button_Ikona.Ok, "", _Button_Ikona.Brak, True, -1, DialogResult.OK, -1, "", _Button_Ikona.Brak, Nothing)
                     _form.Button_Zapisz.Text = "Rozpocznij import"
-                    ' After a failure _Dokumenty is Nothing, so the check below refreshes the grid
-                    ' with no rows.
-                    _Dokumenty = Nothing
+                    ' A failure drops this file's documents only. Those of the other files stay.
+                    ReDim Preserve _Dokumenty.Dokumenty_EDK(Liczba_Dokumentow - 1)
                 End Try
             Catch ex As Exception
                 JK_Progres_Ukryj(JK_Progres)
                 JK_Komunikat(_Tlo.Blad, _Ikona.Blad, "Błąd struktury XML", "Błąd struktury XML " & ex.Message, "", _Button_Ikona.Ok, "", _Button_Ikona.Brak, True, -1, DialogResult.OK, -1, "", _Button_Ikona.Brak, Nothing)
                 _form.Button_Zapisz.Text = "Rozpocznij import"
-                _Dokumenty = Nothing
+                ReDim Preserve _Dokumenty.Dokumenty_EDK(Liczba_Dokumentow - 1)
             End Try
         Next
         ' Filters are removed before the refresh, so none left from earlier use of the grid apply
         ' to the new rows.
         JKDGV.Usun_Filtry_DGV()
-        ' The grid is given Nothing when loading failed or no document was added. Otherwise it
-        ' gets the whole collection at once.
+        ' The grid gets the whole collection at once, with no rows when no document was added.
         If IsNothing(_Dokumenty) OrElse IsNothing(_Dokumenty.Dokumenty_EDK) Then
             JKDGV.Odswiez_DGV(True, Nothing, False)
         Else

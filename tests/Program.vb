@@ -51,14 +51,15 @@ Public Class Program
                    Dialog.Controls.OfType(Of Button).First(Function(b) b.Text = Odpowiedz.Przycisk).PerformClick()
                End Sub)
         Next
+        Assert.True(Wynik.AsyncWaitHandle.WaitOne(60000), "Okno czeka na odpowiedź")
         Okno.EndInvoke(Wynik)
     End Sub
 
     ''' <summary>
     ''' Writes Pliki to a new folder and loads them with "Wskaż folder plików XML", whose dialog starts
-    ''' from the folder used last.
+    ''' from the folder used last, then answers Komunikaty.
     ''' </summary>
-    Public Sub Wczytaj_Folder(ParamArray Pliki As XElement())
+    Public Sub Wczytaj_Folder(ByVal Pliki As XElement(), ParamArray Komunikaty As (Tytul As String, Przycisk As String, Przygotuj As Action(Of Form))())
         Dim Folder = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)
         Directory.CreateDirectory(Folder)
         For i = 0 To Pliki.Length - 1
@@ -66,7 +67,7 @@ Public Class Program
         Next
         Rejestr_Zapisz("Ostatnia sciezka", Folder, False)
         UI(Sub() Okno.CheckBox1.Checked = True)
-        Kliknij(Okno.Button_Wczytaj, ("Browse For Folder", "OK", Nothing))
+        Kliknij(Okno.Button_Wczytaj, Komunikaty.Prepend(("Browse For Folder", "OK", Nothing)).ToArray)
     End Sub
 
     ''' <summary>
@@ -74,7 +75,7 @@ Public Class Program
     ''' </summary>
     Public Sub Importuj(ByVal Plik As XElement)
         UI(Sub() Form_Status_Formatka?.Close())
-        Wczytaj_Folder(Plik)
+        Wczytaj_Folder({Plik})
         UI(Sub() Okno.Button_Zapisz.PerformClick())
     End Sub
 

@@ -57,6 +57,26 @@ Public Class Testy_Importu
     End Sub
 
     <Fact>
+    Public Sub Kontrahent_bez_poprawnego_NIP_wedlug_kodu()
+        ' Not using the code as akronim, an invalid NIP goes to !NIEOKREŚLONY!, which keeps its own data.
+        Dim Bledny_NIP = Dokument("K/1", "1234567890")
+        Bledny_NIP.Add(<PODMIOT>K1</PODMIOT>)
+        P.Importuj(Plik(Bledny_NIP))
+        Assert.Equal("1|!NIEOKREŚLONY!|", P.Baza("SELECT EDO_PodID || '|' || Knt_Nazwa1 || '|' || Knt_Nip FROM cdn.EwidencjeDodatkowe, cdn.Kontrahenci WHERE Knt_KntID = 1 AND EDO_NumerObcy = 'K/1'"))
+        ' Using it, two documents with one code and no NIP share the contractor made for the first.
+        Try
+            P.UI(Sub() P.Okno._Uzyj_Kodu_Jako_Akronimu = True)
+            Dim Pierwszy = Dokument("K/2", ""), Drugi = Dokument("K/3", "")
+            Pierwszy.Add(<PODMIOT>K2</PODMIOT>)
+            Drugi.Add(<PODMIOT>K2</PODMIOT>)
+            P.Importuj(Plik(Pierwszy, Drugi))
+            Assert.Equal("2|1|K2", P.Baza("SELECT count(*) || '|' || count(DISTINCT EDO_PodID) || '|' || max(Knt_Kod) FROM cdn.EwidencjeDodatkowe JOIN cdn.Kontrahenci ON Knt_KntID = EDO_PodID WHERE EDO_NumerObcy IN ('K/2', 'K/3')"))
+        Finally
+            P.UI(Sub() P.Okno._Uzyj_Kodu_Jako_Akronimu = False)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Wersja_demo_zapisuje_dziesiec_z_jedenastu()
         P.Importuj(Plik(Enumerable.Range(1, 11).Select(Function(i) Dokument("D/" & i, "1111111111")).ToArray))
         Assert.Equal(10L, P.Baza("SELECT count(*) FROM cdn.EwidencjeDodatkowe WHERE EDO_NumerObcy LIKE 'D/%'"))
@@ -65,7 +85,7 @@ Public Class Testy_Importu
 
     <Fact>
     Public Sub Firma_spoza_cdn_Bazy_nie_loguje_i_nie_importuje()
-        P.Wczytaj_Folder(Plik(Dokument("L/1", "1234563218")))
+        P.Wczytaj_Folder({Plik(Dokument("L/1", "1234563218"))})
         P.Baza("UPDATE cdn.Bazy SET Baz_Nazwa = 'Inna firma'")
         Try
             P.Kliknij(P.Okno.Button_Zapisz, ("Błąd logowania", "OK", Nothing))

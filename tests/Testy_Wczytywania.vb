@@ -12,7 +12,7 @@ Public Class Testy_Wczytywania
 
     <Fact>
     Public Sub Folder_daje_dokumenty_obu_sekcji()
-        P.Wczytaj_Folder(
+        P.Wczytaj_Folder({
             <ROOT>
                 <KONTRAHENCI>
                     <KONTRAHENT><ADRESY><ADRES><NAZWA1>Jan Kowalski</NAZWA1><PESEL>44051401359</PESEL></ADRES></ADRESY></KONTRAHENT>
@@ -30,7 +30,7 @@ Public Class Testy_Wczytywania
                         <NUMER>P/1</NUMER><NUMER_OBCY>P/1</NUMER_OBCY><NIP_KRAJ>PL</NIP_KRAJ><NIP>1234563218</NIP><KWOTA_RAZEM_PLN>2.5</KWOTA_RAZEM_PLN>
                     </DOKUMENT_INNY_PRZYCHOD>
                 </DOKUMENTY_INNE_PRZYCHOD>
-            </ROOT>)
+            </ROOT>})
 
         Assert.Equal("Rozpocznij import, liczba dokumentów: 2", P.UI(Function() P.Okno.Button_Zapisz.Text))
         Assert.True(P.UI(Function() P.Okno.Button_Zapisz.Enabled))
@@ -59,5 +59,17 @@ Public Class Testy_Wczytywania
             Assert.Equal("Rozpocznij import", P.UI(Function() P.Okno.Button_Zapisz.Text))
             Assert.False(P.UI(Function() P.Okno.Button_Zapisz.Enabled))
         Next
+    End Sub
+
+    <Fact>
+    Public Sub Plik_bez_dokumentow_lub_bledny_nie_usuwa_dokumentow_innych_plikow()
+        P.Wczytaj_Folder({<ROOT><KONTRAHENCI/></ROOT>})
+        Assert.Equal("Rozpocznij import, liczba dokumentów: 0", P.UI(Function() P.Okno.Button_Zapisz.Text))
+        ' A file that fails drops its own documents only, whichever file is read first.
+        P.Wczytaj_Folder({<ROOT><DOKUMENTY_INNE_PRZYCHOD><DOKUMENT_INNY_PRZYCHOD><NUMER>D/1</NUMER></DOKUMENT_INNY_PRZYCHOD></DOKUMENTY_INNE_PRZYCHOD></ROOT>,
+                          <ROOT><DOKUMENTY_INNE_PRZYCHOD><DOKUMENT_INNY_PRZYCHOD><NUMER>D/2</NUMER></DOKUMENT_INNY_PRZYCHOD><DOKUMENT_INNY_PRZYCHOD><TERMIN>jutro</TERMIN></DOKUMENT_INNY_PRZYCHOD></DOKUMENTY_INNE_PRZYCHOD></ROOT>},
+                         ("Błąd dekodowania danych pliku XML", "OK", Nothing))
+        Assert.Equal(1, P.UI(Function() P.Okno.DGV.Rows.Count))
+        Assert.Equal("D/1", _Dokumenty.Dokumenty_EDK.Single.NrDokumentu)
     End Sub
 End Class

@@ -92,12 +92,11 @@ Public Module JK_Struktury
     End Class
 
     ''' <summary>
-    ''' The loaded documents. They are Shared, so the loader's _Dokumenty keeps them while the
-    ''' variable is Nothing after a failed file.
+    ''' The loaded documents. They are Shared by every instance of the class.
     ''' </summary>
     Public Class Dokumenty_EDK_Class
         ''' <summary>
-        ''' Nothing until the first AddNew.
+        ''' Nothing until the first load.
         ''' </summary>
         Public Shared Dokumenty_EDK As Dokument_EDK_Class()
 
