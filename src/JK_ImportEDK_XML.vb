@@ -251,7 +251,6 @@ Module JK_ImportEDK_XML
                                                                     ' element, gives 0.
                                                                     _Dokument.Platnosci = IIf(dok_node.InnerText.Trim.ToUpper = "TAK", 1, 0)
                                                                 Case Else
-                                                                    Dim test As Object = dok_node.Name.ToUpper
                                                                     oo()
                                                             End Select
                                                         Next
@@ -272,7 +271,6 @@ Module JK_ImportEDK_XML
                                                         ' reaches the collection.
                                                         _Dokumenty.AddNew(_Dokument)
                                                     Case Else
-                                                        Dim test As Object = nod1.Name.ToUpper
                                                         oo()
                                                 End Select
                                             Next
@@ -356,7 +354,6 @@ Module JK_ImportEDK_XML
                                                                 Case "GENERACJA_PLATNOSCI".ToUpper
                                                                     _Dokument.Platnosci = IIf(dok_node.InnerText.Trim.ToUpper = "TAK", 1, 0)
                                                                 Case Else
-                                                                    Dim test As Object = dok_node.Name.ToUpper
                                                                     oo()
                                                             End Select
                                                         Next
@@ -367,7 +364,6 @@ Module JK_ImportEDK_XML
                                                         End If
                                                         _Dokumenty.AddNew(_Dokument)
                                                     Case Else
-                                                        Dim test As Object = nod1.Name.ToUpper
                                                         oo()
                                                 End Select
                                             Next
@@ -376,7 +372,6 @@ Module JK_ImportEDK_XML
                                             ' documents here.
                                             oo()
                                         Else
-                                            Dim test = node.Name.ToUpper
                                             oo()
                                         End If
                                     End If
