@@ -85,12 +85,12 @@ Module JK_ImportEDK_XML
                 XmlDoc.XmlResolver = Nothing
                 XmlDoc.LoadXml(str_odczyt)
                 Try
-                    For Each XmlElement In XmlDoc
-                        If TypeOf XmlElement Is XmlElement Then
+                    For Each element In XmlDoc
+                        If TypeOf element Is XmlElement Then
                             ' Names are compared after ToUpper, so ROOT, Root and root all match.
                             ' The same holds for every element name below.
-                            If XmlElement.Name.ToUpper = "ROOT".ToUpper Then
-                                For Each node In XmlElement
+                            If element.Name.ToUpper = "ROOT".ToUpper Then
+                                For Each node In element
                                     If TypeOf node Is XmlElement Then
                                         If node.Name.ToUpper = "KONTRAHENCI".ToUpper Then
                                             ' Each child is cast to XmlElement. A comment or text
@@ -99,18 +99,18 @@ Module JK_ImportEDK_XML
                                             For Each kontrahent As XmlElement In node
                                                 If kontrahent.Name.ToUpper = "KONTRAHENT".ToUpper Then
                                                     Dim _Kontrahent As New Podmiot
-                                                    For Each Podmiot As XmlElement In kontrahent
-                                                        Select Case Podmiot.Name.ToUpper
+                                                    For Each knt_node As XmlElement In kontrahent
+                                                        Select Case knt_node.Name.ToUpper
                                                             Case "ADRESY".ToUpper
-                                                                For Each adres_powstalny As XmlElement In Podmiot
-                                                                    Select Case adres_powstalny.Name.ToUpper
+                                                                For Each adres As XmlElement In knt_node
+                                                                    Select Case adres.Name.ToUpper
                                                                         Case "ADRES".ToUpper
-                                                                            For Each adres As XmlElement In adres_powstalny
-                                                                                Select Case adres.Name.ToUpper
+                                                                            For Each adres_node As XmlElement In adres
+                                                                                Select Case adres_node.Name.ToUpper
                                                                                     Case "NAZWA1".ToUpper
-                                                                                        _Kontrahent.Nazwa1 = adres.InnerText.Trim
+                                                                                        _Kontrahent.Nazwa1 = adres_node.InnerText.Trim
                                                                                     Case "PESEL".ToUpper
-                                                                                        _Kontrahent.PESEL = adres.InnerText.Trim
+                                                                                        _Kontrahent.PESEL = adres_node.InnerText.Trim
                                                                                 End Select
                                                                             Next
                                                                     End Select
