@@ -189,7 +189,7 @@ Module JK_ImportEDK_XML
                                                                 Case "NIP".ToUpper
                                                                     ' Keeps the country set by an earlier NIP_KRAJ
                                                                     ' element. The split below may overwrite it.
-                                                                    Dim zmienna As String = _Dokument.Podmiot.Nip_Kraj
+                                                                    Dim Nip_Kraj_poprzedni As String = _Dokument.Podmiot.Nip_Kraj
                                                                     ' Spaces and dashes are removed before splitting, so
                                                                     ' "PL 123-456" is passed as "PL123456".
                                                                     _Dokument.Podmiot.NIP_rozbij_na_NIP_i_kraj(dok_node.InnerText.Trim.Replace(" ", "").Replace("-", ""))
@@ -198,7 +198,7 @@ Module JK_ImportEDK_XML
                                                                     ' split leaves Nothing, that is kept. Concat turns a
                                                                     ' saved Nothing into "".
                                                                     If (IsNothing(_Dokument.Podmiot.Nip_Kraj) OrElse _Dokument.Podmiot.Nip_Kraj.Trim <> "") = False Then
-                                                                        _Dokument.Podmiot.Nip_Kraj = String.Concat(zmienna, "")
+                                                                        _Dokument.Podmiot.Nip_Kraj = String.Concat(Nip_Kraj_poprzedni, "")
                                                                     End If
                                                                 Case "KRAJ".ToUpper
                                                                     ' The country text is passed through
@@ -314,10 +314,10 @@ Module JK_ImportEDK_XML
                                                                 Case "NIP_KRAJ".ToUpper
                                                                     _Dokument.Podmiot.Nip_Kraj = dok_node.InnerText.Trim
                                                                 Case "NIP".ToUpper
-                                                                    Dim zmienna As String = _Dokument.Podmiot.Nip_Kraj
+                                                                    Dim Nip_Kraj_poprzedni As String = _Dokument.Podmiot.Nip_Kraj
                                                                     _Dokument.Podmiot.NIP_rozbij_na_NIP_i_kraj(dok_node.InnerText.Trim.Replace(" ", "").Replace("-", ""))
                                                                     If (IsNothing(_Dokument.Podmiot.Nip_Kraj) OrElse _Dokument.Podmiot.Nip_Kraj.Trim <> "") = False Then
-                                                                        _Dokument.Podmiot.Nip_Kraj = String.Concat(zmienna, "")
+                                                                        _Dokument.Podmiot.Nip_Kraj = String.Concat(Nip_Kraj_poprzedni, "")
                                                                     End If
                                                                 Case "KRAJ".ToUpper
                                                                     _Dokument.Podmiot.Adres.Kraj = JK_Oddaj_Kraj_UE_Nazwa(dok_node.InnerText.Trim)
