@@ -131,7 +131,7 @@ Public Class Form1
             End If
 
             ' A non-empty result marks an EU prefix in the Export tests below.
-            Nazwa_Kraju_UE = JK_Bibliotekax_4.JK_NIP.JK_Oddaj_Kraj_UE_Nazwa((rKontrahent_KNT.NumerNIP.NIPKraj & "").ToString.Trim)
+            Nazwa_Kraju_UE = JK_Bibliotekax_4.JK_NIP.JK_Oddaj_Kraj_UE_Nazwa((rKontrahent_KNT.NumerNIP.NIPKraj & "").Trim)
 
             ' A foreign record with no NIP and no EU prefix matches no branch and keeps its Export
             ' unchanged.
@@ -150,13 +150,13 @@ Public Class Form1
             End If
 
 
-            rKontrahent_KNT.Nazwa1 = (Podmiot.Nazwa1 & "").ToString.Trim
-            rKontrahent_KNT.Nazwa2 = (Podmiot.Nazwa2 & "").ToString.Trim
-            rKontrahent_KNT.Nazwa3 = (Podmiot.Nazwa3 & "").ToString.Trim
-            rKontrahent_KNT.Adres.Ulica = (Podmiot.Adres.Ulica & "").ToString.Trim
-            rKontrahent_KNT.Adres.KodPocztowyZKreska = (Podmiot.Adres.KodPocztowy & "").ToString.Trim
-            rKontrahent_KNT.Adres.Miasto = (Podmiot.Adres.Miasto & "").ToString.Trim
-            rKontrahent_KNT.Adres.Kraj = (Podmiot.Adres.Kraj & "").ToString.Trim
+            rKontrahent_KNT.Nazwa1 = (Podmiot.Nazwa1 & "").Trim
+            rKontrahent_KNT.Nazwa2 = (Podmiot.Nazwa2 & "").Trim
+            rKontrahent_KNT.Nazwa3 = (Podmiot.Nazwa3 & "").Trim
+            rKontrahent_KNT.Adres.Ulica = (Podmiot.Adres.Ulica & "").Trim
+            rKontrahent_KNT.Adres.KodPocztowyZKreska = (Podmiot.Adres.KodPocztowy & "").Trim
+            rKontrahent_KNT.Adres.Miasto = (Podmiot.Adres.Miasto & "").Trim
+            rKontrahent_KNT.Adres.Kraj = (Podmiot.Adres.Kraj & "").Trim
 
 
             'Optimalizacja - nie przetwarzaj gdy jest pusty NIP albo PESEL - do dalszej obsługi
@@ -201,13 +201,13 @@ Public Class Form1
         sesja_KNT = JK_OPT_Login.CreateSession
         rKontrahent_KNT = sesja_KNT.CreateObject("CDN.Kontrahenci").Item("Knt_Kod='!NIEOKREŚLONY!'")
 
-        rKontrahent_KNT.NipE = (Podmiot.Nip_Pelny & "").ToString.Trim
-        rKontrahent_KNT.Nazwa1 = (Podmiot.Nazwa1 & "").ToString.Trim
-        rKontrahent_KNT.Nazwa2 = (Podmiot.Nazwa2 & "").ToString.Trim
-        rKontrahent_KNT.Nazwa3 = (Podmiot.Nazwa3 & "").ToString.Trim
-        rKontrahent_KNT.Adres.Ulica = (Podmiot.Adres.Ulica & "").ToString.Trim
-        rKontrahent_KNT.Adres.KodPocztowyZKreska = (Podmiot.Adres.KodPocztowy & "").ToString.Trim
-        rKontrahent_KNT.Adres.Miasto = (Podmiot.Adres.Miasto & "").ToString.Trim
+        rKontrahent_KNT.NipE = (Podmiot.Nip_Pelny & "").Trim
+        rKontrahent_KNT.Nazwa1 = (Podmiot.Nazwa1 & "").Trim
+        rKontrahent_KNT.Nazwa2 = (Podmiot.Nazwa2 & "").Trim
+        rKontrahent_KNT.Nazwa3 = (Podmiot.Nazwa3 & "").Trim
+        rKontrahent_KNT.Adres.Ulica = (Podmiot.Adres.Ulica & "").Trim
+        rKontrahent_KNT.Adres.KodPocztowyZKreska = (Podmiot.Adres.KodPocztowy & "").Trim
+        rKontrahent_KNT.Adres.Miasto = (Podmiot.Adres.Miasto & "").Trim
         Return rKontrahent_KNT
     End Function
     Private Sub Button_Wczytaj_Click(sender As Object, e As EventArgs) Handles Button_Wczytaj.Click
